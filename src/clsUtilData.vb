@@ -391,12 +391,12 @@ Partial Public Class clsUtilData
     Public Shared StringFormat_PrintReceiptDateTime As String
     Public Shared StringFormat_PrintReceiptTime As String
 
-    Private Shared POSDatabaseSettingNodeName As String
-    Private Shared POSFontSettingNodeName As String
-    Private Shared POSDisplayAndPortSettingNodeName As String
-    Private Shared POSReceiptPrinterSettingNodeName As String
-    Private Shared POSJobOrderSettingNodeName As String
-    Private Shared POSCustomReceiptPrinterSettingNodeName As String
+    Private Const POSDatabaseSettingNodeName As String = "DatabaseSetting"
+    Private Const POSFontSettingNodeName As String = "FontSetting"
+    Private Const POSDisplayAndPortSettingNodeName As String = "DisplayAndPortSetting"
+    Private Const POSReceiptPrinterSettingNodeName As String = "ReceiptPrinterSetting"
+    Private Const POSJobOrderSettingNodeName As String = "JobOrderSetting"
+    Private Const POSCustomReceiptPrinterSettingNodeName As String = "CustomReceiptPrinterSetting"
 
     Public Shared POSSaveToLogFile As Boolean
 
@@ -837,7 +837,6 @@ Partial Public Class clsUtilData
             dtConfig = New DataTable
         End Try
 
-        dtConfig = New DataTable
         If dtConfig.Rows.Count = 0 Then
             Call SetFontVariable(profileXMLFile)
             Exit Sub
@@ -1763,6 +1762,8 @@ Partial Public Class clsUtilData
 
             POSMainProperty("FrontSystemType") = 0
             POSMainProperty("CalculateVATWhenFreeBill") = 1
+            POSMainProperty("YearSetting") = 0
+            POSMainProperty("BrandID") = 0
         End If
 
         POSDisplayYear = POSMainProperty("YearSetting")
@@ -2083,6 +2084,75 @@ Partial Public Class clsUtilData
                                                             ByVal shopID As Integer, _
                                                             ByVal computerID As Integer) As Boolean
         Return SetShopPropertyAndOperateTimeVAT(dbUtil, conn, shopID, computerID, ProgramFor.FrontProgram)
+    End Function
+
+    ''' <summary>
+    ''' This loads the shop row, its sale modes, program properties, field lists and feature data,
+    ''' after the main and computer properties. Returns False without changes if the shop is not
+    ''' found.
+    ''' </summary>
+    Public Shared Function SetShopPropertyAndOperateTimeVAT(ByVal dbUtil As CDBUtil, _
+                                                            ByVal conn As MySql.Data.MySqlClient.MySqlConnection, _
+                                                            ByVal shopID As Integer, _
+                                                            ByVal computerID As Integer, ByVal setFromProgram As ProgramFor) As Boolean
+        Dim dtShop As DataTable
+        dtShop = POSDBSQLFront.POSUtilSQL.GetShopProperty(dbUtil, conn, shopID)
+
+        If dtShop.Rows.Count = 0 Then
+            Return False
+        End If
+
+        POSShopID = shopID
+        POSShopProperty = dtShop.Rows(0)
+        POSShopVAT = POSShopProperty("VAT")
+        POSServiceCharge = POSShopProperty("ServiceCharge")
+        POSShopOpenTime = POSShopProperty("OpenTime")
+        POSShopCloseTime = POSShopProperty("CloseTime")
+        POSInvID = FrontUtilMySQL.GetComputerStockToInvID(dbUtil, conn, shopID, computerID)
+        Call SetCurrentSessionDate(dbUtil, conn, shopID)
+
+        POSShopSaleModeProperty = POSDBSQLFront.POSUtilSQL.GetShopSaleModeProperty(dbUtil, conn, shopID)
+        POSKDSSaleModeProperty = GetAndSetKDSSaleModePropertyDataTable(dbUtil, conn, shopID)
+        POSProgramPropertyList = ProgramPropertyFunction.ListProgramPropertyData(dbUtil, conn)
+
+        ' Sale mode 1 restores these copies, so a sale mode that changes the live rows and list
+        ' leaves them as loaded. The next SetAllPropertyBySaleMode always applies.
+        POSDefaultMainProperty = CopyDataRow(POSMainProperty)
+        POSDefaultShopProperty = CopyDataRow(POSShopProperty)
+        POSDefaultComputerProperty = CopyDataRow(POSComputerProperty)
+        POSDefaultProgramPropertyList = New List(Of ProgramPropertyFunction.ProgramProperty_Data)(POSProgramPropertyList)
+        currentSaleMode = 0
+
+        dtOrderTransactionField = FrontUtilMySQL.GetTransactionFieldData(dbUtil, conn, dtOrderDetailField, dtOrderProductSetLinkField, dtPayDetailField, dtPayByVoucherField, dtOtherIncomeField)
+        dtProductField = FrontUtilMySQL.GetProductFieldData(dbUtil, conn, dtProductGroupField, dtProductDeptField)
+        Call FrontUtilMySQL.GetHistoryFieldData(dbUtil, conn, dtHistoryOfChangeDetailField, dtHistoryOfMoveOrderDetailField, dtHistoryOfMoveTableField)
+
+        PMS_PayTypeToPMS = FrontUtilMySQL.GetPayTypeSendToPMS(dbUtil, conn)
+        CMCPMS_PayTypeToPMS = FrontUtilMySQL.ListCMCPMSPaymentChargeToRoom(dbUtil, conn, shopID)
+        POSHotSpotWirelessProperty = FrontUtilMySQL.GetWirelessProperty(dbUtil, conn, shopID)
+        dtPOSQuestionData = FrontUtilMySQL.ListQuestionUDDData(dbUtil, conn)
+        dtPOSQuestionOption = FrontUtilMySQL.ListAllQuestionUDDOption(dbUtil, conn)
+        POSDiscountHasSaleMode = FrontUtilMySQL.IsPromotionHasSaleModeField(dbUtil, conn)
+        POSCancelReceiptWhenNewFullTax = FrontUtilMySQL.IsCancelReceiptWhenCreateNewFullTax(dbUtil, conn)
+        POSHasSCDPromotion = FrontUtilMySQL.HasSCDExemptVATPromotion(dbUtil, conn, shopID)
+        POSHasRewardPoint = FrontUtilMySQL.HasRewardPointFeature(dbUtil, conn, pRoMiSeUtil.pRoMiSeUtil.FormatDateForMySQL(POSCurrentDate))
+        POSPrepaidConfig = PrepaidConfig_Data.NewPrepaidConfig(FrontUtilMySQL.GetPrepaidConfig(dbUtil, conn))
+        POSExchangeConfig = ExchangeCurrencyConfig_Data.NewExchangeConfig(FrontUtilMySQL.GetExchangeCurrencyConfig(dbUtil, conn))
+        POSConvertNPromoToBonusProduct = SetConvertNPromotionToBonusProductData(dbUtil, conn, "", shopID)
+        dtAllExchangeCurrency = POSDBSQLFront.POSUtilSQL.GetAllCurrency(dbUtil, conn)
+
+        Call SetPropertyForFrontProductionProgram()
+        If POSMainSystemCompany = MainSystemForCompany.MyKitchen Then
+            Call SetPropertyForMyKitchen()
+        End If
+
+        Return True
+    End Function
+
+    Private Shared Function CopyDataRow(ByVal rData As DataRow) As DataRow
+        Dim rCopy As DataRow = rData.Table.Clone().NewRow()
+        rCopy.ItemArray = rData.ItemArray
+        Return rCopy
     End Function
 
     Private Shared Sub SetPropertyForFrontProductionProgram()
@@ -2656,7 +2726,10 @@ Partial Public Class clsUtilData
     '-------------------------------------------------------------------------------------------------------
 
     Public Shared Sub TestOPOSPrint(ByVal printText As String)
-
+        ' Station 2 is the receipt station of the OPOS printer.
+        If POSPrintReceiptFromOPOS Then
+            Call OPOSReceiptPrinter.PrintNormal(2, printText)
+        End If
     End Sub
 
     ''' <summary>
@@ -2681,7 +2754,7 @@ Partial Public Class clsUtilData
             Else
                 strReplaceFor = rComputer("RegistrationNumber")
             End If
-            strHeader = Mid(strHeader, 1, FoundLocation - 1) & strReplaceFor & Mid(strHeader, strTemp + 1)
+            strHeader = Mid(strHeader, 1, FoundLocation - 1) & strReplaceFor & Mid(strHeader, strTemp)
         End If
 
         replaceKey = "#POS_SHOP#"
@@ -2691,7 +2764,7 @@ Partial Public Class clsUtilData
 
             Dim strReplaceFor As String
             strReplaceFor = POSShopProperty("ProductLevelName")
-            strHeader = Mid(strHeader, 1, FoundLocation - 1) & strReplaceFor & Mid(strHeader, strTemp + 1)
+            strHeader = Mid(strHeader, 1, FoundLocation - 1) & strReplaceFor & Mid(strHeader, strTemp)
         End If
 
         Return strHeader
