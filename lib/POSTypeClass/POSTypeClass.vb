@@ -122,11 +122,14 @@ Namespace POSTypeClass
         Public PaperWidth As Integer
     End Class
 
-    Public Class HeaderLogo_Data
+    ''' <summary>
+    ''' A Structure: the caller grows the logo array and reads the new, empty slot before filling it.
+    ''' </summary>
+    Public Structure HeaderLogo_Data
         Public SaleMode As Integer
         Public HeaderLogo As Image
-        Public HeaderLogoPath As String = ""
-        Public HeaderLogoName As String = ""
+        Public HeaderLogoPath As String
+        Public HeaderLogoName As String
 
         Public Shared Function NewHeaderLogoData(ByVal saleMode As Integer, ByVal headerLogo As Image, ByVal headerLogoPath As String, ByVal headerLogoName As String) As HeaderLogo_Data
             Return New HeaderLogo_Data With {.SaleMode = saleMode, .HeaderLogo = headerLogo, .HeaderLogoPath = headerLogoPath, .HeaderLogoName = headerLogoName}
@@ -138,7 +141,7 @@ Namespace POSTypeClass
         Public Shared Function CopyNewLogoForSaleMode(ByVal saleMode As Integer, ByVal fromLogo As HeaderLogo_Data) As HeaderLogo_Data
             Return NewHeaderLogoData(saleMode, fromLogo.HeaderLogo, fromLogo.HeaderLogoPath, fromLogo.HeaderLogoName)
         End Function
-    End Class
+    End Structure
 
     Public Class MagneticReaderProperty
         Public TrackDelimiterCharacter As String
