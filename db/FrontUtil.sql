@@ -437,7 +437,7 @@ CREATE TABLE OrderTransactionFront (
   QueueName VARCHAR(100) NULL,
   MemberDiscountID INT NOT NULL DEFAULT 0,
   TransactionStatusID INT NOT NULL DEFAULT 0,
-  SaleDate DATE NOT NULL,
+  SaleDate DATE NULL,
   TableID INT NOT NULL DEFAULT 0,
   PRIMARY KEY (TransactionID, ComputerID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -449,7 +449,7 @@ CREATE TABLE OrderTransaction (
   QueueName VARCHAR(100) NULL,
   MemberDiscountID INT NOT NULL DEFAULT 0,
   TransactionStatusID INT NOT NULL DEFAULT 0,
-  SaleDate DATE NOT NULL,
+  SaleDate DATE NULL,
   ShopID INT NOT NULL DEFAULT 0,
   CloseComputerID INT NOT NULL DEFAULT 0,
   SessionID INT NOT NULL DEFAULT 0,
@@ -468,7 +468,7 @@ CREATE TABLE PayDetail (
 CREATE TABLE CashOutOrderTransaction (
   TransactionID INT NOT NULL DEFAULT 0,
   ComputerID INT NOT NULL DEFAULT 0,
-  CashOutDate DATE NOT NULL,
+  CashOutDate DATE NULL,
   ShopID INT NOT NULL DEFAULT 0,
   TransactionStatusID INT NOT NULL DEFAULT 0,
   SessionID INT NOT NULL DEFAULT 0,

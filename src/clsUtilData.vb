@@ -3549,7 +3549,7 @@ Partial Public Class clsUtilData
 
     Public Shared Function GetPaymentImage(ByVal payTypeID As Integer) As System.Drawing.Bitmap
         Dim fileName As String
-        fileName = Application.StartupPath & System.IO.Path.DirectorySeparatorChar & "Resources\Payment" & System.IO.Path.DirectorySeparatorChar & "Payment_"
+        fileName = Application.StartupPath & System.IO.Path.DirectorySeparatorChar & "Resources" & System.IO.Path.DirectorySeparatorChar & "Payment" & System.IO.Path.DirectorySeparatorChar & "Payment_"
 
         ' IDs below 10 are zero-padded, so 5 looks for Payment_05.png and 12 for Payment_12.png. A
         ' missing or unreadable file gives Nothing.

@@ -84,6 +84,9 @@ Public Class LoadFromDatabaseTests
         Assert.Equal(1, clsUtilData.dtPOSPayType.Rows.Count)
         Assert.Equal(4, clsUtilData.dtPOSPayType.Rows(0)("PayTypeID"))
         Assert.Equal("us-US", clsUtilData.CurrentCultureString)
+        POSLanguageFunction.POSLangID = 1
+        clsUtilData.SetCurrentLangCultureString(db.DBUtil, db.Conn)
+        Assert.Equal("en-GB", clsUtilData.CurrentCultureString)
     End Sub
 
     <Fact>

@@ -52,9 +52,10 @@ Public Class TestDatabase
 
     ''' <summary>
     ''' Shop 11 with computer 3, staff 8, a sale-mode-2 row and a few program properties, loaded the
-    ''' way the front program loads them: main property, computer, then shop.
+    ''' way the front program loads them: main property, computer, then shop. extraRows adds the
+    ''' rows a case needs before the load.
     ''' </summary>
-    Public Sub LoadShop()
+    Public Sub LoadShop(Optional ByVal extraRows As String = "")
         Exec("DELETE FROM MainProperty; DELETE FROM ComputerProperty; DELETE FROM ProductLevel; DELETE FROM ComputerAccess;
             DELETE FROM ShopSaleMode; DELETE FROM ProgramPropertyValue; DELETE FROM SessionEndDayDetail; DELETE FROM Staffs; DELETE FROM StaffRole;
             INSERT INTO MainProperty (YearSetting, AutoCloseTransactionAfterPaid) VALUES (0, 0);
@@ -70,7 +71,7 @@ Public Class TestDatabase
               VALUES (1, 57, 1, 1, ''), (1, 57, 2, 9, ''), (1, 60, 1, 2, ''), (1, 6, 1, 1, ''), (1, 46, 1, 1, ''), (2, 62, 1, 5, '');
             INSERT INTO SessionEndDayDetail (ProductLevelID, IsEndDay, SessionDate) VALUES (11, 0, '2026-01-05');
             INSERT INTO StaffRole (StaffRoleID, StaffRoleName) VALUES (2, 'Cashier');
-            INSERT INTO Staffs (StaffID, StaffRoleID, StaffFirstName, StaffLastName, Activated) VALUES (8, 2, 'Ann', 'Lee', 1);")
+            INSERT INTO Staffs (StaffID, StaffRoleID, StaffFirstName, StaffLastName, Activated) VALUES (8, 2, 'Ann', 'Lee', 1);" & extraRows)
         clsUtilData.POSFrontProgramFor = clsUtilData.ProgramFor.FrontProgram
         clsUtilData.POSMainSystemCompany = 0
         Assert.True(clsUtilData.SetPOSMainProperty(DBUtil, Conn))
