@@ -339,7 +339,7 @@ CREATE TABLE ExchangeRate (
   MainCurrencyID INT NOT NULL DEFAULT 0,
   CurrencyID INT NOT NULL DEFAULT 0,
   ExchangeRate DECIMAL(18,6) NOT NULL DEFAULT 0,
-  MainCurrencyRatio DECIMAL(18,4) NOT NULL DEFAULT 0,
+  MainCurrencyRatio DECIMAL(18,4) NOT NULL DEFAULT 1,
   PRIMARY KEY (ShopID, ExchangeDate, CurrencyID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 

@@ -731,6 +731,7 @@ Partial Public Class clsUtilData
         strData = xmlData.GetValue(POSDisplayAndPortSettingNodeName, "pRoMiSeAdVisionFolder", "")
         If strData = "" Then
             xmlData.SetValue(POSDisplayAndPortSettingNodeName, "pRoMiSeAdVisionFolder", "C:\Program Files\pRoMiSe\pRoMiSeAdVision")
+            strData = "C:\Program Files\pRoMiSe\pRoMiSeAdVision"
         End If
         POSAdVisionFolderPath = strData
 
@@ -2115,14 +2116,6 @@ Partial Public Class clsUtilData
         POSKDSSaleModeProperty = GetAndSetKDSSaleModePropertyDataTable(dbUtil, conn, shopID)
         POSProgramPropertyList = ProgramPropertyFunction.ListProgramPropertyData(dbUtil, conn)
 
-        ' Sale mode 1 restores these copies, so a sale mode that changes the live rows and list
-        ' leaves them as loaded. The next SetAllPropertyBySaleMode always applies.
-        POSDefaultMainProperty = CopyDataRow(POSMainProperty)
-        POSDefaultShopProperty = CopyDataRow(POSShopProperty)
-        POSDefaultComputerProperty = CopyDataRow(POSComputerProperty)
-        POSDefaultProgramPropertyList = New List(Of ProgramPropertyFunction.ProgramProperty_Data)(POSProgramPropertyList)
-        currentSaleMode = 0
-
         dtOrderTransactionField = FrontUtilMySQL.GetTransactionFieldData(dbUtil, conn, dtOrderDetailField, dtOrderProductSetLinkField, dtPayDetailField, dtPayByVoucherField, dtOtherIncomeField)
         dtProductField = FrontUtilMySQL.GetProductFieldData(dbUtil, conn, dtProductGroupField, dtProductDeptField)
         Call FrontUtilMySQL.GetHistoryFieldData(dbUtil, conn, dtHistoryOfChangeDetailField, dtHistoryOfMoveOrderDetailField, dtHistoryOfMoveTableField)
@@ -2146,10 +2139,21 @@ Partial Public Class clsUtilData
             Call SetPropertyForMyKitchen()
         End If
 
+        ' Sale mode 1 restores these copies, so a sale mode that changes the live rows and list
+        ' leaves them as loaded, overrides included. The next SetAllPropertyBySaleMode always applies.
+        POSDefaultMainProperty = CopyDataRow(POSMainProperty)
+        POSDefaultShopProperty = CopyDataRow(POSShopProperty)
+        POSDefaultComputerProperty = CopyDataRow(POSComputerProperty)
+        POSDefaultProgramPropertyList = New List(Of ProgramPropertyFunction.ProgramProperty_Data)(POSProgramPropertyList)
+        currentSaleMode = 0
+
         Return True
     End Function
 
     Private Shared Function CopyDataRow(ByVal rData As DataRow) As DataRow
+        If rData Is Nothing Then
+            Return Nothing
+        End If
         Dim rCopy As DataRow = rData.Table.Clone().NewRow()
         rCopy.ItemArray = rData.ItemArray
         Return rCopy
@@ -2263,9 +2267,9 @@ Partial Public Class clsUtilData
 
         currentPrinter = ""
 
-        ' Setting PrinterName to Nothing selects the Windows default printer. If none is set as
-        ' default, an empty name is returned.
-        ps.PrinterName = Nothing
+        ' A new PrinterSettings names the default printer, under .NET and Mono alike (Mono keeps a
+        ' PrinterName of Nothing). If none is set as default, an empty name is returned.
+        ps.PrinterName = New System.Drawing.Printing.PrinterSettings().PrinterName
 
         If ps.IsDefaultPrinter Then
             currentPrinter = ps.PrinterName
@@ -3024,14 +3028,10 @@ Partial Public Class clsUtilData
             mainCurrencyRatio = 1
         End If
 
-        Dim exRate As Decimal
-
         ' The rate is per MainCurrencyRatio units of foreign currency. With rate 35 and ratio 1, a
-        ' price of 10 becomes 350. With rate 25 and ratio 100, a price of 1000 becomes 1000 * 0.25
-        ' = 250.
-        exRate = exchangeRate / mainCurrencyRatio
-
-        Return currencyPrice * exRate
+        ' price of 10 becomes 350. With rate 25 and ratio 100, a price of 1000 becomes 1000 * 25
+        ' / 100 = 250. Multiplying first keeps the quotient from being cut.
+        Return currencyPrice * exchangeRate / mainCurrencyRatio
     End Function
 
     Public Shared Function ConvertMainCurrencyToOtherCurrency(ByVal mainCurrencyPrice As Decimal, ByVal exchangeRate As Decimal, ByRef mainCurrencyRatio As Decimal) As Decimal
@@ -3039,14 +3039,10 @@ Partial Public Class clsUtilData
             exchangeRate = 1
         End If
 
-        Dim exRate As Decimal
-
         ' This is the inverse of ConvertCurrencyToMainCurrency. With rate 35 and ratio 1, a main
         ' price of 350 becomes 10. A rate of 0 is treated as 1 for this call only, because the
-        ' parameter is ByVal. The ratio is not changed here.
-        exRate = mainCurrencyRatio / exchangeRate
-
-        Return mainCurrencyPrice * exRate
+        ' parameter is ByVal. The ratio is not changed here. Multiplying first keeps it exact.
+        Return mainCurrencyPrice * mainCurrencyRatio / exchangeRate
     End Function
 
     Public Shared Function Currency_DisplayCurrencyPriceString(ByVal currencyPrice As Decimal, ByVal dtCurrencyInfo As DataTable, ByVal rCurrencry As DataRow) As String
@@ -3180,7 +3176,9 @@ Partial Public Class clsUtilData
             rMainCurrency = dtExchageCurrencyDetail.Select("CurrencyID = " & rForPayCurrency(0)("CashChange_SubCurrencyID"))
 
             If rMainCurrency.Length = 0 Then
+                ' No rate for the sub currency: the remainder stays in the cash-change currency.
                 subCashChangeCurrencyCashChangeAmount = 0
+                subCurrencyCashChangeAmount = 0
             Else
                 subCashChangeCurrencyCashChangeAmount = subCurrencyCashChangeAmount
                 ' When the cash-change currency is not the main currency, the remainder is first
@@ -3201,8 +3199,8 @@ Partial Public Class clsUtilData
 
         If mainCashChangeCurrencyCashChangeAmount <> 0 Then
 
-            If IsDBNull(rForPayCurrency(0)("CurrencyShortName")) Then
-                rForPayCurrency(0)("CurrencyShortName") = ""
+            If IsDBNull(rTempCurrency(0)("CurrencyShortName")) Then
+                rTempCurrency(0)("CurrencyShortName") = ""
             End If
 
             cashChangeCurrencyList.Add(Data_CashChangeByCurrency.NewCashChangeByCurrency(rForPayCurrency(0)("CashChange_MainCurrencyID"), rTempCurrency(0)("CurrencyShortName"), mainCashChangeCurrencyCashChangeAmount))
@@ -3252,6 +3250,10 @@ Partial Public Class clsUtilData
             Else
                 strPriceToDot = Mid(txtAmount.Text, 1, FoundDot - 1)
                 strAfterDot = Mid(txtAmount.Text, FoundDot)
+                ' Nothing before the point, as in ".75" or "-.5", counts as 0.
+                If strPriceToDot = "" Or strPriceToDot = "-" Then
+                    strPriceToDot = strPriceToDot & "0"
+                End If
             End If
 
             ' Only the whole-number part is grouped, and the typed decimal tail is kept as is. So

@@ -45,6 +45,18 @@ Namespace AMS.Profile
             Return CStr(value)
         End Function
 
+        ''' <summary>
+        ''' The entry's text, or defaultValue (Nothing included) when the entry is missing or its text is
+        ''' empty. A default typed as Object, such as another GetValue's result, comes here.
+        ''' </summary>
+        Public Function GetValue(ByVal section As String, ByVal entry As String, ByVal defaultValue As Object) As Object
+            Dim value As Object = GetValue(section, entry)
+            If value Is Nothing OrElse CStr(value) = "" Then
+                Return defaultValue
+            End If
+            Return value
+        End Function
+
         ''' <summary>The entry's text as an Integer, or defaultValue when the entry is missing, empty or not an integer.</summary>
         Public Function GetValue(ByVal section As String, ByVal entry As String, ByVal defaultValue As Integer) As Integer
             Dim value As Object = GetValue(section, entry)

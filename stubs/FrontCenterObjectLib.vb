@@ -1,5 +1,6 @@
 ' Stand-in for the print manager link (FrontCenterObjectLib): the print manager is another program,
-' not to be had here. Nothing is sent; it keeps what it was asked in shared fields.
+' not to be had here. Nothing is sent; it keeps what it was asked in shared fields. A server address
+' is accepted when it parses as an IP address.
 
 Namespace FrontCenterObjectLib
 
@@ -25,7 +26,12 @@ Namespace FrontCenterObjectLib
             LastServerFromComputerID = fromComputerID
             LastServerFromStaffID = fromStaffID
             LastServerTableID = tableID
-            errorMessage = "No print manager server is reachable from this stand-in (" & ipAddress & ")."
+            Dim address As System.Net.IPAddress = Nothing
+            If System.Net.IPAddress.TryParse(ipAddress, address) Then
+                errorMessage = ""
+                Return True
+            End If
+            errorMessage = "The print manager server address """ & ipAddress & """ is not an IP address."
             Return False
         End Function
 

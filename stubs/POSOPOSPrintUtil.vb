@@ -1,5 +1,5 @@
 ' Stand-in for the maker's OPOS printing helper (POSOPOSPrintUtil): it drives an OPOS device, not to be
-' had here. It keeps what it was asked in shared fields.
+' had here. It keeps what it was asked in shared fields. A printer opens only by its device name.
 
 Namespace POSOPOSPrintUtil
 
@@ -10,6 +10,9 @@ Namespace POSOPOSPrintUtil
         Public Shared LastDrawerName As String
 
         Public Shared Function InitializeOPOSReceiptPrinter(ByVal printerName As String, ByVal headerLogoPath As String) As COPTRLib.OPOSPOSPrinterClass
+            If printerName Is Nothing OrElse printerName = "" Then
+                Return Nothing
+            End If
             Dim printer As New COPTRLib.OPOSPOSPrinterClass
             printer.DeviceName = printerName
             printer.LogoPath = headerLogoPath

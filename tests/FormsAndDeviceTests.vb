@@ -49,8 +49,9 @@ Public Class FormsAndDeviceTests
     End Sub
 
     <Fact>
-    Public Sub NoDefaultPrinterGivesAnEmptyName()
-        Assert.Equal("", clsUtilData.PrintDocumentDefaultPrinter(New System.Drawing.Printing.PrinterSettings))
+    Public Sub DefaultPrinterIsTheSystemDefaultQueue()
+        ' run.sh makes the queue "Receipt" the default printer.
+        Assert.Equal("Receipt", clsUtilData.PrintDocumentDefaultPrinter(New System.Drawing.Printing.PrinterSettings))
     End Sub
 
     <Fact>
@@ -65,6 +66,10 @@ Public Class FormsAndDeviceTests
             txtAmount.Text = "1234.6"
             clsUtilData.FormatTextBoxForInsertAmount(txtAmount, "#,##0")
             Assert.Equal("1,235", txtAmount.Text)
+
+            txtAmount.Text = ".75"
+            clsUtilData.FormatTextBoxForInsertAmount(txtAmount)
+            Assert.Equal("0.75", txtAmount.Text)
 
             txtAmount.Text = "abc"
             clsUtilData.FormatTextBoxForInsertAmount(txtAmount)
@@ -129,10 +134,15 @@ Public Class FormsAndDeviceTests
     <Fact>
     Public Sub PrintManagerMessageGoesToTheServerOfProperty1091OrTheLocalOne()
         Directory.CreateDirectory(logFolder)
+        File.Delete(Path.Combine(logFolder, "JobOrderLog_" & Now.ToString("ddMMyyyy") & ".txt"))
         db.LoadShop("INSERT INTO ProgramPropertyValue (ProgramTypeID, PropertyID, KeyID, PropertyValue, PropertyTextValue) VALUES (1, 1091, 1, 1, '127.0.0.1');")
         clsUtilData.SendMessageToPrintManager(db.DBUtil, db.Conn, 21, 3, 4, 8, 2, "")
         Assert.Equal("127.0.0.1", FrontCenterObjectLib.FrontObjLib.LastServerIPAddress)
         Assert.Equal(21, FrontCenterObjectLib.FrontObjLib.LastServerTransID)
+        Assert.DoesNotContain("PrintManagerServer Error", TodaysLog("JobOrderLog"))
+
+        db.LoadShop("INSERT INTO ProgramPropertyValue (ProgramTypeID, PropertyID, KeyID, PropertyValue, PropertyTextValue) VALUES (1, 1091, 1, 1, '');")
+        clsUtilData.SendMessageToPrintManager(db.DBUtil, db.Conn, 23, 3, 4, 8, 2, "")
         Assert.Contains("SendMessageToPrintManager To PrintManagerServer Error", TodaysLog("JobOrderLog"))
 
         db.LoadShop()

@@ -36,6 +36,8 @@ Public Class ProfileTests
         Assert.Equal(POSSerialPort.CommPortType.RS232, clsUtilData.POSPortProperty.DrawerPortType)
         Assert.Equal(4, clsUtilData.POSHeaderLogoData.Length)
         Assert.False(clsUtilData.POSPrintReceiptFromOPOS)
+        Assert.Equal("Receipt", clsUtilData.POSReceiptPrinter.PrinterName)
+        Assert.Equal("C:\Program Files\pRoMiSe\pRoMiSeAdVision", clsUtilData.POSAdVisionFolderPath)
 
         ' A user edits the profile; drawer type 5 overrides the drawer port with 101.
         xmlData.SetValue("FontSetting", "ReceiptHeaderDetailFont", "Arial, 10pt")
@@ -120,6 +122,8 @@ Public Class ProfileTests
 
         clsUtilData.ReleaseOPOSPrinter()
         Assert.False(printer.Opened)
+        clsUtilData.TestOPOSPrint("After release")
+        Assert.DoesNotContain("After release", printer.PrintedText)
         clsUtilData.InitialOPOSReceiptPrinter(profile)
         Assert.Same(printer, POSOPOSPrintUtil.ReceiptPrintUtil.ReleasedPrinter)
         Assert.True(clsUtilData.OPOSReceiptPrinter.Opened)
@@ -129,7 +133,27 @@ Public Class ProfileTests
         Assert.False(clsUtilData.OPOSReceiptPrinter.Opened)
         Assert.True(clsUtilData.POSLink2OtherSystem.LoggedOut)
         clsUtilData.POSLink2OtherSystem = Nothing
-        clsUtilData.POSPrintReceiptFromOPOS = False
+
+        ' Without a device name the OPOS printer does not open.
+        xmlData.SetValue("ReceiptPrinterSetting", "ReceiptPrinterName", "")
+        clsUtilData.InitailProgramFrontVariable(profile)
+        Assert.False(clsUtilData.POSPrintReceiptFromOPOS)
+    End Sub
+
+    <Fact>
+    Public Sub FontSectionWithMissingEntriesGivesTheDefaultFont()
+        Dim profile As String = NewProfilePath()
+        Dim xmlData As New AMS.Profile.Xml With {.Name = profile}
+        xmlData.SetValue("FontSetting", "ReceiptFirstLineHeaderFont", "Arial, 20pt")
+        clsUtilData.POSReceiptPrinter = Nothing
+        clsUtilData.POSJobOrderHeaderFont = Nothing
+        clsUtilData.InitailProgramFrontVariable(profile)
+        Assert.Equal(20.0F, clsUtilData.POSReceiptFirstLineHeaderFont.SizeInPoints)
+        Assert.Equal(SystemFonts.DefaultFont, clsUtilData.POSReceiptCashChangeFont)
+        Assert.Equal(SystemFonts.DefaultFont, clsUtilData.POSReceiptTimeInOutFont)
+        Assert.Equal(SystemFonts.DefaultFont, clsUtilData.POSReceiptTimeInOutAtFooterFont)
+        Assert.Equal("Receipt", clsUtilData.POSReceiptPrinter.PrinterName)
+        Assert.Equal(16.0F, clsUtilData.POSJobOrderHeaderFont.SizeInPoints)
     End Sub
 
     <Fact>

@@ -39,7 +39,9 @@ Public Class RuleTests
         Assert.Equal(1D, ratio)
         ratio = 100
         Assert.Equal(250D, clsUtilData.ConvertCurrencyToMainCurrency(1000, 25, ratio))
-        Assert.Equal(10D, Math.Round(clsUtilData.ConvertMainCurrencyToOtherCurrency(350, 35, 1), 10))
+        Assert.Equal(10D, clsUtilData.ConvertCurrencyToMainCurrency(3, 10, 3D))
+        Assert.Equal(10D, clsUtilData.ConvertMainCurrencyToOtherCurrency(350, 35, 1))
+        Assert.Equal(10D, clsUtilData.ConvertMainCurrencyToOtherCurrency(75, 7.5D, 1))
         Assert.Equal(350D, clsUtilData.ConvertMainCurrencyToOtherCurrency(350, 0, 1))
     End Sub
 

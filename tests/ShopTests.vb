@@ -135,6 +135,34 @@ Public Class ShopTests
     End Sub
 
     <Fact>
+    Public Sub CashChangeIsExactAndKeepsWhatTheSubCurrencyCannotTake()
+        db.Exec("DELETE FROM Currency; DELETE FROM ExchangeRate;
+            INSERT INTO Currency (CurrencyID, CurrencyShortName, CashChange_MainCurrencyID, CashChange_SubCurrencyID, CashChange_SubCurrencyForAmountLessThan)
+              VALUES (1, 'THB', 1, 2, 20), (2, 'USD', 0, 0, 0), (3, 'MYR', 0, 0, 0), (4, 'PAY', 3, 1, 5), (5, 'PAY', 1, 6, 20), (7, 'PAY', 8, 1, 5), (8, NULL, 0, 0, 0);
+            INSERT INTO ExchangeRate (ShopID, ExchangeDate, MainCurrencyID, CurrencyID, ExchangeRate)
+              VALUES (11, '2026-01-05', 1, 1, 1), (11, '2026-01-05', 1, 2, 35), (11, '2026-01-05', 1, 3, 7.5), (11, '2026-01-05', 1, 8, 2);")
+        db.LoadShop()
+
+        ' 75 THB of change in MYR at 7.5, THB under 5 MYR: exactly 10 MYR.
+        Dim cashChange As List(Of Data_CashChangeByCurrency) = clsUtilData.CreateCashChangeByCurrenyList(db.DBUtil, db.Conn, 75, 4)
+        Assert.Equal(1, cashChange.Count)
+        Assert.Equal("MYR", cashChange(0).CurrencyShortName)
+        Assert.Equal(10D, cashChange(0).CashChangeAmount)
+
+        ' The sub currency 6 has no rate: all the change stays in THB.
+        cashChange = clsUtilData.CreateCashChangeByCurrenyList(db.DBUtil, db.Conn, 367.5D, 5)
+        Assert.Equal(1, cashChange.Count)
+        Assert.Equal(367.5D, cashChange(0).CashChangeAmount)
+
+        ' The cash-change currency 8 has no short name.
+        cashChange = clsUtilData.CreateCashChangeByCurrenyList(db.DBUtil, db.Conn, 30, 7)
+        Assert.Equal(1, cashChange.Count)
+        Assert.Equal(8, cashChange(0).CurrencyID)
+        Assert.Equal("", cashChange(0).CurrencyShortName)
+        Assert.Equal(15D, cashChange(0).CashChangeAmount)
+    End Sub
+
+    <Fact>
     Public Sub ProductionProgramAndMyKitchenOverrideTheLoadedShop()
         Dim profile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
         Dim xmlData As New AMS.Profile.Xml With {.Name = profile}
@@ -151,6 +179,15 @@ Public Class ShopTests
         Assert.Equal(0, pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 46, 1))
         Assert.Equal(3, clsUtilData.POSShopProperty("PrintReferenceBarCodeInReceipt"))
         Assert.Equal(1, pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 62, 0))
+
+        ' A production program keeps its overrides in sale mode 1, which restores the defaults.
+        clsUtilData.SetAllPropertyBySaleMode(1)
+        Assert.Equal(2, clsUtilData.POSComputerProperty("PrintToKitchen"))
+        Assert.Equal(0, clsUtilData.POSShopProperty("PrintBillDetailBeforeCheckBill"))
+        Assert.Equal(1, clsUtilData.POSMainProperty("AutoCloseTransactionAfterPaid"))
+        Assert.Equal(0, pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 46, 1))
+        Assert.Equal(1, pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSDefaultProgramPropertyList, 62, 0))
+        Assert.Equal(3, clsUtilData.POSDefaultShopProperty("PrintReferenceBarCodeInReceipt"))
         clsUtilData.POSFrontProgramFor = clsUtilData.ProgramFor.FrontProgram
         clsUtilData.POSMainSystemCompany = 0
     End Sub
@@ -167,5 +204,18 @@ Public Class ShopTests
         Assert.Equal(14.0F, clsUtilData.POSReceiptDetailFont.SizeInPoints)
         Assert.True(New AMS.Profile.Xml With {.Name = profile}.HasSection("ReceiptPrinterSetting"))
         Assert.False(clsUtilData.POSPrintReceiptFromOPOS)
+    End Sub
+
+    <Fact>
+    Public Sub WebServiceWithAnUnknownComputerStillLoadsTheShopAndStaff()
+        Dim profile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
+        db.LoadShop()
+        db.Exec("UPDATE ProductLevel SET ProductLevelName = 'Other Shop'; UPDATE Staffs SET StaffFirstName = 'Eve';")
+        ' As in a fresh process, where no computer row has been loaded.
+        clsUtilData.POSComputerProperty = Nothing
+        clsUtilData.SetAllVariableForWebService(profile, db.DBUtil, db.Conn, 11, 99, 8)
+        Assert.Equal("Other Shop", clsUtilData.POSShopProperty("ProductLevelName"))
+        Assert.Null(clsUtilData.POSDefaultComputerProperty)
+        Assert.Equal("Eve  Lee", clsUtilData.POSStaffData.szStaffFullName)
     End Sub
 End Class
