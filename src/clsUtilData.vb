@@ -730,8 +730,8 @@ Partial Public Class clsUtilData
 
         strData = xmlData.GetValue(POSDisplayAndPortSettingNodeName, "pRoMiSeAdVisionFolder", "")
         If strData = "" Then
-            xmlData.SetValue(POSDisplayAndPortSettingNodeName, "pRoMiSeAdVisionFolder", "C:\Program Files\pRoMiSe\pRoMiSeAdVision")
             strData = "C:\Program Files\pRoMiSe\pRoMiSeAdVision"
+            xmlData.SetValue(POSDisplayAndPortSettingNodeName, "pRoMiSeAdVisionFolder", strData)
         End If
         POSAdVisionFolderPath = strData
 

@@ -35,14 +35,7 @@ Namespace AMS.Profile
 
         ''' <summary>The entry's text, or defaultValue when the entry is missing or its text is empty.</summary>
         Public Function GetValue(ByVal section As String, ByVal entry As String, ByVal defaultValue As String) As String
-            Dim value As Object = GetValue(section, entry)
-            If value Is Nothing Then
-                Return defaultValue
-            End If
-            If CStr(value) = "" Then
-                Return defaultValue
-            End If
-            Return CStr(value)
+            Return DirectCast(GetValue(section, entry, CObj(defaultValue)), String)
         End Function
 
         ''' <summary>
