@@ -553,12 +553,14 @@ CREATE TABLE OrderCalculateNPromotionToBonusProductTemp (
   ComputerID INT NOT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
--- Tables whose columns the code only lists (Show Fields).
-
 CREATE TABLE PayDetailFront (
   PayDetailID INT NOT NULL DEFAULT 0,
-  PRIMARY KEY (PayDetailID)
+  TransactionID INT NOT NULL DEFAULT 0,
+  ComputerID INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (TransactionID, ComputerID, PayDetailID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Tables whose columns the code only lists (Show Fields).
 
 CREATE TABLE OrderTransactionOtherIncomeDetailFront (
   OtherIncomeDetailID INT NOT NULL DEFAULT 0,

@@ -690,6 +690,10 @@ Friend Class FrontUtilMySQL
             sql = "Delete From PayByVoucherFront " & transCondition
             dbUtil.sqlExecute(sql, objCnn)
 
+            ' Pay Detail Front
+            sql = "Delete From PayDetailFront " & transCondition
+            dbUtil.sqlExecute(sql, objCnn)
+
         Next
     End Function
 

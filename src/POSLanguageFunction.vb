@@ -158,9 +158,8 @@ Public Class POSLanguageFunction
 
     Public Shared Sub SetLanguageXMLFile()
         Dim _pathOfCurrentApp As String
-        ' Environment.CurrentDirectory is the process working directory, which need not be the
-        ' executable's folder.
-        _pathOfCurrentApp = Environment.CurrentDirectory
+        ' The file lies beside the program, whatever the working directory is.
+        _pathOfCurrentApp = Application.StartupPath
 
         SetLanguageXMLFile(_pathOfCurrentApp)
     End Sub
@@ -173,6 +172,7 @@ Public Class POSLanguageFunction
         _resourceFolder = Trim(FrontUtilMySQL.GetTabletResourceFolder(dbUtil, conn))
         If Trim(_resourceFolder) = "" Then
             dtPOSLanguage = New DataTable
+            Exit Sub
         End If
 
         _ds = New DataSet

@@ -1206,7 +1206,14 @@ Partial Public Class clsUtilData
         End If
 
         ' The logo array is emptied on every call, so reloading never stacks duplicate sale-mode
-        ' entries.
+        ' entries. The earlier images are disposed first, which releases their files.
+        If Not POSHeaderLogoData Is Nothing Then
+            For Each HeaderLogoData As HeaderLogo_Data In POSHeaderLogoData
+                If Not HeaderLogoData.HeaderLogo Is Nothing Then
+                    HeaderLogoData.HeaderLogo.Dispose()
+                End If
+            Next
+        End If
         ReDim POSHeaderLogoData(-1)
         ' Sale mode 1 must be loaded first. The calls for modes 2 to 4 copy mode 1's logo when
         ' their own profile entry is missing.

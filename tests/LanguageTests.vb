@@ -23,14 +23,14 @@ Public Class LanguageTests
         POSLanguageFunction.POSLangID = 3
         Assert.Equal("default", POSLanguageFunction.GetLanguageText(4, 1, "default"))
 
-        Dim currentFolder As String = Environment.CurrentDirectory
+        Dim fileBesideProgram As String = Path.Combine(Application.StartupPath, "LangModuleRes.xml")
         Try
-            Environment.CurrentDirectory = folder
+            File.Copy(Path.Combine(folder, "LangModuleRes.xml"), fileBesideProgram, True)
             POSLanguageFunction.POSLangID = 2
             POSLanguageFunction.SetLanguageXMLFile()
             Assert.Equal("ไม่พบเครื่องพิมพ์", POSLanguageFunction.GetLanguageText(4, 1, "default"))
         Finally
-            Environment.CurrentDirectory = currentFolder
+            File.Delete(fileBesideProgram)
         End Try
 
         POSLanguageFunction.SetLanguageXMLFile(Path.Combine(folder, "missing"))

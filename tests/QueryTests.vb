@@ -2,7 +2,8 @@ Imports System.IO
 Imports pRoMiSeProgramProperty
 
 ''' <summary>
-''' L2, P3, D6, D7, Q1, Q2, Q5 and Q6: the loaders and queries that read single tables.
+''' L2, P3, D6, D7, Q1, Q2, Q5 and Q6: the loaders and queries that read single tables; the daily
+''' cleanup of front orders.
 ''' </summary>
 Public Class QueryTests
     Implements IClassFixture(Of TestDatabase)
@@ -179,5 +180,16 @@ Public Class QueryTests
         clsUtilData.RefreshCurrentDepositCashAmount(db.DBUtil, db.Conn)
         Assert.Equal(0D, clsUtilData.POSDepositCashSetting.CurrentDepositAmount)
         Assert.Equal(0D, clsUtilData.POSDepositCashSetting.CurrentCashSaleAmount)
+    End Sub
+
+    <Fact>
+    Public Sub DailyCleanupRemovesHeldOrdersWithTheirPaymentRows()
+        db.Exec("DELETE FROM OrderTransactionFront; DELETE FROM PayDetailFront;
+            INSERT INTO OrderTransactionFront (TransactionID, ComputerID, TransactionStatusID, SaleDate) VALUES (1, 3, 9, '2026-12-02'), (2, 3, 1, '2026-12-02');
+            INSERT INTO PayDetailFront (PayDetailID, TransactionID, ComputerID) VALUES (1, 1, 3), (1, 2, 3);")
+        FrontUtilMySQL.DeleteHoldTransactionAndYesterdayTransaction(db.DBUtil, db.Conn, #12/2/2026#, #12/2/2026#)
+        Assert.Equal(1L, db.Scalar("Select Count(*) From OrderTransactionFront Where TransactionID = 2"))
+        Assert.Equal(1L, db.Scalar("Select Count(*) From PayDetailFront Where TransactionID = 2"))
+        Assert.Equal(0L, db.Scalar("Select Count(*) From PayDetailFront Where TransactionID = 1"))
     End Sub
 End Class
