@@ -2229,13 +2229,13 @@ Partial Public Class clsUtilData
             If Not ps.PrinterSettings.IsValid Then
                 If isDisplayErrorMessage Then
                     Dim msg(4) As String
-                    msg(0) = POSLanguageFunction.GetLanguageText(4, 1, "ไม่พบเครื่องพิมพ์")
+                    msg(0) = POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 1, "ไม่พบเครื่องพิมพ์")
                     msg(1) = " "
                     msg(2) = receiptPrinter.PrinterName
                     msg(3) = " "
-                    msg(4) = POSLanguageFunction.GetLanguageText(4, 2, "ที่จะใช้สำหรับพิมพ์ใบเสร็จ โปรแกรมจะทำการพิมพ์ผ่าน default printer แทน")
+                    msg(4) = POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 2, "ที่จะใช้สำหรับพิมพ์ใบเสร็จ โปรแกรมจะทำการพิมพ์ผ่าน default printer แทน")
 
-                    MessageBox.Show(String.Concat(msg), POSLanguageFunction.GetLanguageText(4, 3, "ไม่พบเครื่องพิมพ์"), MessageBoxButtons.OK)
+                    MessageBox.Show(String.Concat(msg), POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 3, "ไม่พบเครื่องพิมพ์"), MessageBoxButtons.OK)
                 End If
 
                 ' If the named printer is invalid, the Windows default printer is used instead.
@@ -2257,7 +2257,7 @@ Partial Public Class clsUtilData
             ' Unlike the receipt printer, this message is always shown when the custom printer is
             ' invalid.
             If Not ps.PrinterSettings.IsValid Then
-                MessageBox.Show(POSLanguageFunction.GetLanguageText(4, 1, "ไม่พบเครื่องพิมพ์") & " " & POSCustomReceiptPrinter.PrinterName & POSLanguageFunction.GetLanguageText(4, 2, "ที่จะใช้สำหรับพิมพ์ใบเสร็จ โปรแกรมจะทำการพิมพ์ผ่าน default printer แทน"), POSLanguageFunction.GetLanguageText(4, 3, "ไม่พบเครื่องพิมพ์"), MessageBoxButtons.OK)
+                MessageBox.Show(POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 1, "ไม่พบเครื่องพิมพ์") & " " & POSCustomReceiptPrinter.PrinterName & POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 2, "ที่จะใช้สำหรับพิมพ์ใบเสร็จ โปรแกรมจะทำการพิมพ์ผ่าน default printer แทน"), POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 3, "ไม่พบเครื่องพิมพ์"), MessageBoxButtons.OK)
 
                 POSCustomReceiptPrinter.PrinterName = clsUtilData.PrintDocumentDefaultPrinter(ps.PrinterSettings)
 
@@ -3342,12 +3342,12 @@ Partial Public Class clsUtilData
         ' assumes the combobox already holds at least three items.
         If cboChangeDate.Items.Count = 0 Then
             cboChangeDate.Items.Add("-")
-            cboChangeDate.Items.Add(POSLanguageFunction.GetLanguageText(4, 4, "เปลี่ยนวันที่"))
-            cboChangeDate.Items.Add(POSLanguageFunction.GetLanguageText(4, 5, "ไม่กำหนดวัน"))
+            cboChangeDate.Items.Add(POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 4, "เปลี่ยนวันที่"))
+            cboChangeDate.Items.Add(POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 5, "ไม่กำหนดวัน"))
         Else
             cboChangeDate.Items(0) = "-"
-            cboChangeDate.Items(1) = POSLanguageFunction.GetLanguageText(4, 4, "เปลี่ยนวันที่")
-            cboChangeDate.Items(2) = POSLanguageFunction.GetLanguageText(4, 5, "ไม่กำหนดวัน")
+            cboChangeDate.Items(1) = POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 4, "เปลี่ยนวันที่")
+            cboChangeDate.Items(2) = POSLanguageFunction.GetLanguageText(POSLanguageFunction.LANG_FRONTUTIL, 5, "ไม่กำหนดวัน")
         End If
     End Sub
 
