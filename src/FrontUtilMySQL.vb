@@ -499,7 +499,7 @@ Friend Class FrontUtilMySQL
     End Function
 
 
-    Public Shared Function GetLanugageDetail(ByVal DBUtil As CDBUtil, ByVal objCnn As MySqlConnection, _
+    Public Shared Function GetLanguageDetail(ByVal DBUtil As CDBUtil, ByVal objCnn As MySqlConnection, _
                                          ByVal langID As Integer) As DataTable
         Dim sql As String
 

@@ -974,16 +974,16 @@ Partial Public Class clsUtilData
     End Sub
 
     Public Shared Sub SetJobOrderFontVariableFromWebService(ByVal dbUtil As CDBUtil, ByVal conn As MySql.Data.MySqlClient.MySqlConnection)
-        Dim tableletResourceXMLFile As String
-        tableletResourceXMLFile = Trim(FrontUtilMySQL.GetTabletResourceFolder(dbUtil, conn))
+        Dim tabletResourceXMLFile As String
+        tabletResourceXMLFile = Trim(FrontUtilMySQL.GetTabletResourceFolder(dbUtil, conn))
         ' With no tablet resource folder, the job-order fonts keep their current values.
-        If tableletResourceXMLFile = "" Then
+        If tabletResourceXMLFile = "" Then
             Exit Sub
         End If
 
-        tableletResourceXMLFile = tableletResourceXMLFile & System.IO.Path.DirectorySeparatorChar & "pRoMiSeFrontRes.xml"
+        tabletResourceXMLFile = tabletResourceXMLFile & System.IO.Path.DirectorySeparatorChar & "pRoMiSeFrontRes.xml"
 
-        POSDBSQLFront.POSUtilSQL.InsertErrorDetail(dbUtil, conn, "Tablet WebService XML Folder : " & tableletResourceXMLFile)
+        POSDBSQLFront.POSUtilSQL.InsertErrorDetail(dbUtil, conn, "Tablet WebService XML Folder : " & tabletResourceXMLFile)
         POSDBSQLFront.POSUtilSQL.InsertErrorDetail(dbUtil, conn, "Tablet WebService : Before Set Job Order Front " & clsUtilData.POSJobOrderTransactionNameFont.ToString)
 
         Try
@@ -991,7 +991,7 @@ Partial Public Class clsUtilData
             Dim defaultJobOrderFont As String
             Dim strData As String
 
-            xmlData.Name = tableletResourceXMLFile
+            xmlData.Name = tabletResourceXMLFile
 
             'Job Order
             If Not xmlData.HasSection(POSJobOrderSettingNodeName) Then
@@ -2455,7 +2455,7 @@ Partial Public Class clsUtilData
         Dim dtLanguage As DataTable
         Dim cultureString As String
 
-        dtLanguage = FrontUtilMySQL.GetLanugageDetail(dbUtil, conn, POSLanguageFunction.POSLangID)
+        dtLanguage = FrontUtilMySQL.GetLanguageDetail(dbUtil, conn, POSLanguageFunction.POSLangID)
 
         If dtLanguage.Rows.Count = 0 Then
             ' The culture string falls back to "us-US" when the language row or its value is
@@ -2624,20 +2624,20 @@ Partial Public Class clsUtilData
 
         Dim logFileName As String
         Dim DirSeparator As String = System.IO.Path.DirectorySeparatorChar
-        Dim MailCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
+        Dim logCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
         ' The date uses InvariantCulture, so file names follow the pattern Prefix + ext + "_" +
         ' ddMMyyyy + ".txt" regardless of locale. This gives one file per day.
-        Dim deliveryDate As String = Now.ToString("ddMMyyyy", MailCulture)
+        Dim logDate As String = Now.ToString("ddMMyyyy", logCulture)
 
         Select Case DataLogType
             Case DataLogFileType.JobOrderLog
-                logFileName = "JobOrderLog" & extFileName & "_" & deliveryDate & ".txt"
+                logFileName = "JobOrderLog" & extFileName & "_" & logDate & ".txt"
 
             Case DataLogFileType.OtherLog
-                logFileName = extFileName & "_" & deliveryDate & ".txt"
+                logFileName = extFileName & "_" & logDate & ".txt"
 
             Case Else
-                logFileName = "FrontModuleLog" & extFileName & "_" & deliveryDate & ".txt"
+                logFileName = "FrontModuleLog" & extFileName & "_" & logDate & ".txt"
 
         End Select
 
@@ -2655,7 +2655,7 @@ Partial Public Class clsUtilData
             swLog = New System.IO.StreamWriter(fsLog)
 
             If Trim(logHeader) <> "" Then
-                swLog.WriteLine(Now.ToString("dd-MM-yyyy HH:mm:ss.fff", MailCulture) & " : " & logHeader)
+                swLog.WriteLine(Now.ToString("dd-MM-yyyy HH:mm:ss.fff", logCulture) & " : " & logHeader)
             End If
 
             ' Any non-empty detail writes a separator line. A detail that is only spaces, such as
@@ -2750,32 +2750,32 @@ Partial Public Class clsUtilData
                                                                ByVal strHeader As String, ByVal rComputer As DataRow) As String
         'Replace Data For #POS_NUM# With rComputer("RegistrationNumber")
         'Replace Data For #POS_SHOP# With POSShopProperty("ProductLevelName")
-        Dim strTemp As String
+        Dim afterKeyPosition As Integer
         Dim replaceKey As String
-        Dim FoundLocation As String
+        Dim FoundLocation As Integer
 
         replaceKey = "#POS_NUM#"
         ' Only the first occurrence of each placeholder is replaced.
         FoundLocation = InStr(strHeader, replaceKey)
         If FoundLocation <> 0 Then
-            strTemp = FoundLocation + Len(replaceKey)
+            afterKeyPosition = FoundLocation + Len(replaceKey)
             Dim strReplaceFor As String
             If IsDBNull(rComputer("RegistrationNumber")) Then
                 strReplaceFor = ""
             Else
                 strReplaceFor = rComputer("RegistrationNumber")
             End If
-            strHeader = Mid(strHeader, 1, FoundLocation - 1) & strReplaceFor & Mid(strHeader, strTemp)
+            strHeader = Mid(strHeader, 1, FoundLocation - 1) & strReplaceFor & Mid(strHeader, afterKeyPosition)
         End If
 
         replaceKey = "#POS_SHOP#"
         FoundLocation = InStr(strHeader, replaceKey)
         If FoundLocation <> 0 Then
-            strTemp = FoundLocation + Len(replaceKey)
+            afterKeyPosition = FoundLocation + Len(replaceKey)
 
             Dim strReplaceFor As String
             strReplaceFor = POSShopProperty("ProductLevelName")
-            strHeader = Mid(strHeader, 1, FoundLocation - 1) & strReplaceFor & Mid(strHeader, strTemp)
+            strHeader = Mid(strHeader, 1, FoundLocation - 1) & strReplaceFor & Mid(strHeader, afterKeyPosition)
         End If
 
         Return strHeader
