@@ -148,8 +148,6 @@ Public Class POSLanguageFunction
                 dtPOSLanguage = _ds.Tables(0)
             End If
         Catch ex As Exception
-            Dim strEx As String
-            strEx = ex.ToString
             clsUtilData.WriteDataToLogFile("Set Langauge XML File Failed.", ex.ToString)
             dtPOSLanguage = New DataTable
         End Try
@@ -246,16 +244,10 @@ Public Class POSLanguageFunction
                 ' column or a DBNull cell throws here and falls back to the default text.
                 Return _selectedRows(0).Item(_languageColumn)
             Catch ex As Exception
-                Dim strEx As String
-                strEx = ex.ToString
-
                 Return defaultText
             End Try
 
         Catch ex As Exception
-            Dim strEx As String
-            strEx = ex.ToString
-
             Return defaultText
         End Try
 

@@ -2453,7 +2453,6 @@ Partial Public Class clsUtilData
 
     Public Shared Sub SetCurrentLangCultureString(ByVal dbUtil As CDBUtil, ByVal conn As MySql.Data.MySqlClient.MySqlConnection)
         Dim dtLanguage As DataTable
-        Dim cultureString As String
 
         dtLanguage = FrontUtilMySQL.GetLanguageDetail(dbUtil, conn, POSLanguageFunction.POSLangID)
 
@@ -2466,8 +2465,7 @@ Partial Public Class clsUtilData
                 If IsDBNull(dtLanguage.Rows(0)("LangCultureString")) Then
                     CurrentCultureString = "us-US"
                 Else
-                    cultureString = dtLanguage.Rows(0)("LangCultureString")
-                    CurrentCultureString = cultureString
+                    CurrentCultureString = dtLanguage.Rows(0)("LangCultureString")
                 End If
 
             Catch ex As Exception
@@ -2623,7 +2621,6 @@ Partial Public Class clsUtilData
                                             ByVal DataLogType As DataLogFileType, ByVal extFileName As String) As Boolean
 
         Dim logFileName As String
-        Dim DirSeparator As String = System.IO.Path.DirectorySeparatorChar
         Dim logCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
         ' The date uses InvariantCulture, so file names follow the pattern Prefix + ext + "_" +
         ' ddMMyyyy + ".txt" regardless of locale. This gives one file per day.
