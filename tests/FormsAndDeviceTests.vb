@@ -2,8 +2,8 @@ Imports System.IO
 Imports POSSerialPort
 
 ''' <summary>
-''' C9, C10, C11, W1, W2, H1 and H2: log files, payment images, printers, Windows Forms helpers,
-''' the cash drawer and the print manager.
+''' Log files, payment images, printers, Windows Forms helpers, the cash drawer and the print
+''' manager.
 ''' </summary>
 Public Class FormsAndDeviceTests
     Implements IClassFixture(Of TestDatabase)

@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' L1 and L2: screen text from LangModuleRes.xml.
+''' Screen text from LangModuleRes.xml.
 ''' </summary>
 Public Class LanguageTests
 

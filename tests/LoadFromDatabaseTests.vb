@@ -1,5 +1,5 @@
 ''' <summary>
-''' D1, D2 and D4: the main property, the computer with its payments and discounts, and the staff.
+''' The main property, the computer with its payments and discounts, and the staff.
 ''' </summary>
 Public Class LoadFromDatabaseTests
     Implements IClassFixture(Of TestDatabase)

@@ -1,8 +1,8 @@
 Imports System.IO
 
 ''' <summary>
-''' P1 to P4 and Q8: the profile file, fonts from FrontConfigSetting, the OPOS printer and the
-''' receipt header placeholders.
+''' The profile file, fonts from FrontConfigSetting, the OPOS printer and the receipt header
+''' placeholders.
 ''' </summary>
 Public Class ProfileTests
     Implements IClassFixture(Of TestDatabase)

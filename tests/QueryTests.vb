@@ -2,8 +2,9 @@ Imports System.IO
 Imports pRoMiSeProgramProperty
 
 ''' <summary>
-''' L2, P3, D6, D7, Q1, Q2, Q5 and Q6: the loaders and queries that read single tables; the daily
-''' cleanup of front orders.
+''' The loaders and queries that read single tables: tablet language and job-order fonts, session
+''' date, reader settings, payments, customers, table numbers and deposit cash; the daily cleanup of
+''' front orders.
 ''' </summary>
 Public Class QueryTests
     Implements IClassFixture(Of TestDatabase)

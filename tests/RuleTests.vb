@@ -1,7 +1,8 @@
 Imports pRoMiSeUtil
 
 ''' <summary>
-''' The calculation rules of clsUtilData that need no database: C1, C4, C5, C6, C7.
+''' The calculation rules of clsUtilData that need no database: rounding types, VAT, split tables,
+''' currencies and weighted discounts.
 ''' </summary>
 Public Class RuleTests
 

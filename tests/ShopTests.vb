@@ -1,7 +1,8 @@
 Imports System.IO
 
 ''' <summary>
-''' D3, D5, C2, C3, Q3, Q4 and Q7: what loading the shop sets, and the jobs that read it.
+''' What loading the shop sets, alone or in the web-service load, and what reads it: sale modes,
+''' PMS pay types, return products, product names by language and cash change.
 ''' </summary>
 Public Class ShopTests
     Implements IClassFixture(Of TestDatabase)
