@@ -1357,7 +1357,7 @@ Partial Public Class clsUtilData
         End If
 
         Dim TrackDelimiterChar As String
-        Dim EndDataDelimeter As String
+        Dim EndDataDelimiter As String
 
         ' DBNull delimiters become empty strings.
         If Not IsDBNull(dtMagnetic.Rows(0)("TrackDelimiterCharacter")) Then
@@ -1368,12 +1368,12 @@ Partial Public Class clsUtilData
 
 
         If Not IsDBNull(dtMagnetic.Rows(0)("EndDataDelimiter")) Then
-            EndDataDelimeter = dtMagnetic.Rows(0)("EndDataDelimiter")
+            EndDataDelimiter = dtMagnetic.Rows(0)("EndDataDelimiter")
         Else
-            EndDataDelimeter = ""
+            EndDataDelimiter = ""
         End If
 
-        POSMagneticReaderProperty = MagneticReaderProperty.NewMagneticRederData(TrackDelimiterChar, dtMagnetic.Rows(0)("DataTrackNo"), dtMagnetic.Rows(0)("MagneticReadingType"), dtMagnetic.Rows(0)("StartDataPosition"), dtMagnetic.Rows(0)("EndDataPosition"), dtMagnetic.Rows(0)("PositionFromBack"), EndDataDelimeter)
+        POSMagneticReaderProperty = MagneticReaderProperty.NewMagneticRederData(TrackDelimiterChar, dtMagnetic.Rows(0)("DataTrackNo"), dtMagnetic.Rows(0)("MagneticReadingType"), dtMagnetic.Rows(0)("StartDataPosition"), dtMagnetic.Rows(0)("EndDataPosition"), dtMagnetic.Rows(0)("PositionFromBack"), EndDataDelimiter)
 
     End Sub
 
@@ -3100,19 +3100,19 @@ Partial Public Class clsUtilData
             Return cashChangeCurrencyList
         End If
 
-        Dim dtExchageCurrencyDetail As DataTable
+        Dim dtExchangeCurrencyDetail As DataTable
 
-        '---------------------- Read ExchageCurrency From DataBase-------------------------------
-        dtExchageCurrencyDetail = POSDBSQLFront.POSUtilSQL.GetExchangeCurrencyDetail(dbUtil, conn, POSShopID, pRoMiSeUtil.pRoMiSeUtil.FormatDateForMySQL(POSCurrentDate))
+        '---------------------- Read ExchangeCurrency From DataBase-------------------------------
+        dtExchangeCurrencyDetail = POSDBSQLFront.POSUtilSQL.GetExchangeCurrencyDetail(dbUtil, conn, POSShopID, pRoMiSeUtil.pRoMiSeUtil.FormatDateForMySQL(POSCurrentDate))
 
-        If dtExchageCurrencyDetail.Rows.Count = 0 Then
+        If dtExchangeCurrencyDetail.Rows.Count = 0 Then
             Return cashChangeCurrencyList
         End If
 
         ' ------------ Find for Pay CurrencyID for this Pay Type --------------------------
         If forPayCurrencyID = 0 Then
             ' 0 means the main currency of the current day's rates, taken from the first rate row.
-            forPayCurrencyID = dtExchageCurrencyDetail.Rows(0)("MainCurrencyID")
+            forPayCurrencyID = dtExchangeCurrencyDetail.Rows(0)("MainCurrencyID")
         End If
 
         Dim rForPayCurrency() As DataRow
@@ -3136,11 +3136,11 @@ Partial Public Class clsUtilData
         ' Get main Currency For this PayType
 
         '----------------- CashChange MainCashChange is Main Currency ---------------------
-        If rForPayCurrency(0)("CashChange_MainCurrencyID") = dtExchageCurrencyDetail.Rows(0)("MainCurrencyID") Then
+        If rForPayCurrency(0)("CashChange_MainCurrencyID") = dtExchangeCurrencyDetail.Rows(0)("MainCurrencyID") Then
             mainCashChangeCurrencyCashChangeAmount = mainCurrencyTotalCashChange
             rTempCurrency = dtAllExchangeCurrency.Select("CurrencyID = " & rForPayCurrency(0)("CashChange_MainCurrencyID"))
         Else
-            rTempCurrency = dtExchageCurrencyDetail.Select("CurrencyID = " & rForPayCurrency(0)("CashChange_MainCurrencyID"))
+            rTempCurrency = dtExchangeCurrencyDetail.Select("CurrencyID = " & rForPayCurrency(0)("CashChange_MainCurrencyID"))
             If rTempCurrency.Length = 0 Then
                 Return cashChangeCurrencyList
             End If
@@ -3177,7 +3177,7 @@ Partial Public Class clsUtilData
         If subCurrencyCashChangeAmount <> 0 Then
 
 
-            rMainCurrency = dtExchageCurrencyDetail.Select("CurrencyID = " & rForPayCurrency(0)("CashChange_SubCurrencyID"))
+            rMainCurrency = dtExchangeCurrencyDetail.Select("CurrencyID = " & rForPayCurrency(0)("CashChange_SubCurrencyID"))
 
             If rMainCurrency.Length = 0 Then
                 ' No rate for the sub currency: the remainder stays in the cash-change currency.
@@ -3188,7 +3188,7 @@ Partial Public Class clsUtilData
                 ' When the cash-change currency is not the main currency, the remainder is first
                 ' converted back to main currency. It is then converted again into the sub
                 ' currency. The two conversions must run in this order.
-                If rForPayCurrency(0)("CashChange_MainCurrencyID") <> dtExchageCurrencyDetail.Rows(0)("MainCurrencyID") And rTempCurrency.Length > 0 Then
+                If rForPayCurrency(0)("CashChange_MainCurrencyID") <> dtExchangeCurrencyDetail.Rows(0)("MainCurrencyID") And rTempCurrency.Length > 0 Then
                     subCashChangeCurrencyCashChangeAmount = ConvertCurrencyToMainCurrency(subCashChangeCurrencyCashChangeAmount, rTempCurrency(0)("ExchangeRate"), rTempCurrency(0)("MainCurrencyRatio"))
                 End If
                 subCashChangeCurrencyCashChangeAmount = ConvertMainCurrencyToOtherCurrency(subCashChangeCurrencyCashChangeAmount, rMainCurrency(0)("ExchangeRate"), rMainCurrency(0)("MainCurrencyRatio"))
